@@ -842,10 +842,10 @@ Public Class frm_zTorikomiw
     Private Sub chk_ketugou_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles chk_ketugou.Click
         Dim ii As Integer
         ' Checking assigns a fixed field to each column by position, for files laid out in the
-        ' order of the combo list. Columns 0 through 42 always get a name; 43 and 44 get one only
+        ' order of the combo list. File columns 0 through 42 get a name; 43 and 44 get one only
         ' under the condition below.
         If chk_ketugou.Checked = True Then
-            For ii = 0 To tblDaityou.Columns.Count - 2
+            For ii = 0 To tblDaityou.Columns.Count - 5      '末尾の作業列4列は除く
                 Select Case ii
                     Case 0
                         DG_Zousyos(1).HeaderText = "ISBN"
@@ -996,7 +996,7 @@ Public Class frm_zTorikomiw
             cmb_Koumoku.Items.Add("")
             DG_Zousyo.Refresh()
         Else
-            For ii = 0 To tblDaityou.Columns.Count - 2
+            For ii = 0 To tblDaityou.Columns.Count - 5
                 Select Case ii
                     Case 0
                         DG_Zousyos(1).HeaderText = ""

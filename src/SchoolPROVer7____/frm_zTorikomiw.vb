@@ -409,6 +409,7 @@ Public Class frm_zTorikomiw
             'カンマ数をチェック
             If zComma > 60 Then
                 MessageBox.Show("レコード当たりのカンマ数が多すぎます。" & vbCrLf & "最大カンマ数：[ 60 ]", "ﾃｷｽﾄﾌｧｲﾙ 取込み時 ｴﾗｰ", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                waitDlg.Hide()
                 Exit Sub
             End If
             'レコードをリストボックスに追加（26行まで）
@@ -1404,8 +1405,8 @@ Public Class frm_zTorikomiw
                         DRY_t = tblDaityou.Rows(ii).Item(col_登録番号)
                         DRY_t = DRY_t.Replace(Chr(34), "")      'ダブルクオーテーションは半角カウントしない
                         ' Assigning to a Double converts the text, so a registration number that
-                        ' is not numeric throws. The Catch around the loop swallows it, and no
-                        ' later row is checked.
+                        ' is not numeric throws. The Catch around the loop writes the row as an
+                        ' error, and no later row is checked.
                         ZTC_ACODE_BRKO = tblDaityou.Rows(ii).Item(col_登録番号)
 
                         If ZTC_EX.GetByteCount(DRY_t) > 10 Then     '文字数チェック
@@ -1616,8 +1617,7 @@ Public Class frm_zTorikomiw
                         DRY_t = tblDaityou.Rows(ii).Item(col_叢書名等かな)
                         DRY_t = DRY_t.Replace(Chr(34), "")      'ダブルクオーテーションは半角カウントしない
 
-                        ' The 叢書名等カナ limit is 510 bytes, twice that of the other kana fields.
-                        If ZTC_EX.GetByteCount(DRY_t) > 510 Then     '文字数チェック
+                        If ZTC_EX.GetByteCount(DRY_t) > 255 Then     '文字数チェック
                             ZTC_ERR_MESSEGE = ZTC_ERR_MESSEGE & "・「叢書名カナ」で入力可能な文字数は、半角ｶﾀｶﾅで255文字以内です。" & vbCrLf
                         End If
 
@@ -1826,12 +1826,11 @@ Public Class frm_zTorikomiw
                 '--------------------------------------------------------------------------------
                 If col_本体価格 >= 0 Then     '列が１つも無かったら列インデックス0までのループを抜ける
                     If tblDaityou.Rows(ii).Item(col_本体価格) <> "" Then
-                        ' The implicit conversion to Integer rounds to the nearest whole number,
-                        ' halves to even, so Math.Truncate has nothing left to remove. "1500.6" is
-                        ' stored as 1501 and "1500.5" as 1500. Text that is not a number, or a
-                        ' value beyond the Integer range, throws, and the Catch around the loop
-                        ' then ends the check for all later rows.
-                        Dim wk As Integer = tblDaityou.Rows(ii).Item(col_本体価格)    '整数型に一旦挿入
+                        ' Fix cuts the decimals before the Integer is assigned, so "1500.6" is
+                        ' stored as 1500. Text that is not a number, or a value beyond the Integer
+                        ' range, throws, and the Catch around the loop then writes the row as an
+                        ' error and ends the check for all later rows.
+                        Dim wk As Integer = Fix(tblDaityou.Rows(ii).Item(col_本体価格))    '整数型に一旦挿入
                         wk = Math.Truncate(wk)                                      '小数点以下切り捨て
                         tblDaityou.Rows(ii).Item(col_本体価格) = wk                  '整数値をデータテーブルに書き戻す
 
@@ -2268,7 +2267,8 @@ Public Class frm_zTorikomiw
             Next
 
         Catch ex As Exception
-
+            '読めない行もエラーとして書き込む
+            Writer_ERR_MESSEGE = Writer_ERR_MESSEGE & ZTC_ACODE_BRKO & "    " & ZTC_ERR_KAUNT & "行目" & vbCrLf & "・" & ex.Message & vbCrLf & vbCrLf
         End Try
 
         If oConn IsNot Nothing Then
@@ -3785,7 +3785,24 @@ Public Class frm_zTorikomiw
     End Sub
 
     Private Sub but_Path_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles but_Path.Click
+        Dim wPath As String
 
+        '取込み先DBファイルを選択
+        If dlgOpen.ShowDialog() = DialogResult.Cancel Then Exit Sub
+        lbl_Path.Text = dlgOpen.FileName
+
+        wPath = "Data Source = " & CommonHelpers.Str.ServerName & ";" & _
+             "AttachDbFilename = " & dlgOpen.FileName & ";" & _
+             "User ID = " & CommonHelpers.Str.UserID & ";" & _
+             "Password = " & CommonHelpers.Str.Password & ";"
+
+        If SerchPath(wPath) = True Then
+            Connection = wPath
+            but_Path.Enabled = False
+            zCreate()
+        Else
+            MessageBox.Show("スクールプロデータベースに接続出来ません", "ｴﾗｰ", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End If
     End Sub
 
     '==========================================================================================

@@ -231,6 +231,7 @@ Namespace CommonHelpers
 
             '20171223 "\Database"を付けることで対応
             strDBPath = SeverPath & "\Database"
+            GetAllFiles(strDBPath, "Sp_dbv50_old*.mdb", di)
 
             Return di
 

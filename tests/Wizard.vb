@@ -146,3 +146,11 @@ Public Module Db
         End Using
     End Function
 End Module
+
+Public Module Program
+    Public Function Main(ByVal args() As String) As Integer
+        Main = Xunit.Runner.InProc.SystemConsole.ConsoleRunner.Run(args).GetAwaiter().GetResult()
+        ' xunit の終了監視スレッドが待ちに入るまで待つ (Mono は終了と重なると落ちることがある)
+        Threading.Thread.Sleep(500)
+    End Function
+End Module

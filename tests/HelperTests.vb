@@ -111,6 +111,12 @@ Public Class HelperTests
             Assert.Same(first, frm.ActiveControl)
             Assert.Same(inner, CommonHelpers.ControlHelper.FindControl(frm, "inner"))
             Assert.Null(CommonHelpers.ControlHelper.FindControl(frm, "none"))
+            '読み取り専用しかなければ一巡して止まる
+            first.ReadOnly = True
+            third.ReadOnly = True
+            Dim t As New Threading.Thread(Sub() CommonHelpers.ControlHelper.Move_Enter(frm, Keys.Enter)) With {.IsBackground = True}
+            t.Start()
+            Assert.True(t.Join(5000), "Move_Enter hangs")
         Finally
             frm.Close()
         End Try

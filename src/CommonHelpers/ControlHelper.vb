@@ -76,9 +76,13 @@ Namespace CommonHelpers
             ' SelectNextControl wraps at the end of the tab order. Only controls whose exact type
             ' is TextBox are skipped when read-only; a class derived from TextBox counts as a
             ' stop.
+            Dim firstCtrl As Control = Nothing
             Do
                 frm.SelectNextControl(frm.ActiveControl, bFoward, True, True, True)
                 NextControl = frm.ActiveControl
+                '一巡したら抜ける
+                If NextControl Is firstCtrl Then Exit Do
+                If firstCtrl Is Nothing Then firstCtrl = NextControl
 
                 'テキストボックスの場合、ReadOnlyがTrueならさらに次のコントロールに行く
                 Select Case NextControl.GetType().Name

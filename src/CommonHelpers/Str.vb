@@ -42,18 +42,21 @@ Namespace CommonHelpers
 
             Getpass = ""
 
-            '次ノードがある時ループ
-            While FReader.Read()
+            Try
+                '次ノードがある時ループ
+                While FReader.Read()
 
-                ' Reading continues after a match, so with several Password elements the last one
-                ' wins.
-                Select Case FReader.LocalName
-                    Case "Password"
-                        Getpass = FReader.ReadString
-                End Select
+                    ' Reading continues after a match, so with several Password elements the last one
+                    ' wins.
+                    Select Case FReader.LocalName
+                        Case "Password"
+                            Getpass = FReader.ReadString
+                    End Select
 
-            End While
-            FReader.Close()
+                End While
+            Finally
+                FReader.Close()
+            End Try
 
             Return Getpass
 
@@ -706,9 +709,14 @@ Namespace CommonHelpers
             '
             'ドロップダウンリストの場合は処理を抜ける
             If obj.DropDownStyle = ComboBoxStyle.DropDownList Then Exit Sub
+            'バイト数制限に達している時は
+            If obj.Text.Length >= obj.MaxLength Then
+                'バイト設定が無制限以外なら抜ける
+                If obj.MaxLength <> 0 Then Exit Sub
+            End If
             'アルファベットなら
             Dim char_W As String = e.KeyChar.ToString.ToLower
-            ' Same handling as To_Upper in lower case, without the MaxLength check.
+            ' Same handling as To_Upper in lower case.
             If char_W >= "a" And char_W <= "z" Then
                 e.Handled = True
                 '現在の選択位置を取得

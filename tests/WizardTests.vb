@@ -170,6 +170,27 @@ Public Class WizardTests
         Assert.Equal("9784123456784|ﾜｶﾞﾊｲﾊﾈｺﾃﾞｱﾙ|ﾅﾂﾒｿｳｾｷ", Db.Exec("SELECT ISBN || '|' || 書名かな || '|' || 著者名かな FROM T_図書詳細 WHERE ID = 6"))
     End Sub
 
+    ''' <summary>戻って結合を外し手で付け直すと、外した項目は取り込まず、学習件名はどの列でも、本体価格なしの受入価格も通る。</summary>
+    <Fact>
+    Public Sub 実行_MappingChangedAfter戻る()
+        Db.Create()
+        Dim w As New Wizard
+        w.Files.Enqueue(Wizard.Csv(",1001,2024/04/01,猫,さんすう"))
+        w.Run(AddressOf NextStep, AddressOf Ketugou, AddressOf NextStep,
+              Sub(f) f.btn_Back.PerformClick(),
+              Sub(f)
+                  Ketugou(f)
+                  Wizard.Koumoku(f, 1, "登録番号")
+                  Wizard.Koumoku(f, 2, "受入日")
+                  Wizard.Koumoku(f, 3, "資料名")
+                  Wizard.Koumoku(f, 4, "学習件名")
+                  Wizard.Koumoku(f, 5, "受入価格")
+              End Sub,
+              AddressOf NextStep, AddressOf NextStep)
+        Assert.Equal({"取り込みが終了しました。"}, w.Messages)
+        Assert.Equal("ｻﾝｽｳ", Db.Exec("SELECT 学習件名 FROM T_図書詳細 WHERE 書名かな IS NULL"))
+    End Sub
+
     <Theory>
     <InlineData(True, "新しい書名")>
     <InlineData(False, "古い書名")>

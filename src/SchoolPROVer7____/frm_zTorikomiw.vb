@@ -80,11 +80,8 @@ Public Class frm_zTorikomiw
 
     Private waitDlg As New WaitDialog
 
-    ''' <summary>
-    ''' These two start at 0, not -1. Insrt_Zousyo uses them only when they equal 43 and 44.
-    ''' </summary>
-    Dim col_学習件名 As Integer = 0
-    Dim col_利用対象 As Integer = 0
+    Dim col_学習件名 As Integer = -1
+    Dim col_利用対象 As Integer = -1
 
     ''' <summary>
     ''' Keeps the header line removed through chk_Midasi so that unchecking can put it back.
@@ -273,6 +270,7 @@ Public Class frm_zTorikomiw
             ' file and reads every line, this one included, as data.
             StreamReader = New System.IO.StreamReader(dlgOpen.FileName, System.Text.Encoding.Default)
             Dim stBuffer As String = StreamReader.ReadLine()
+            StreamReader.Close()
             ' The two extra commas make the header line yield one column more than it has fields.
             ' "a,b,c" becomes "a,b,c,," with four commas, so columns "0" to "3" are created. With
             ' the four columns added at the end, the table then holds eight. A header that already
@@ -410,6 +408,7 @@ Public Class frm_zTorikomiw
             If zComma > 60 Then
                 MessageBox.Show("レコード当たりのカンマ数が多すぎます。" & vbCrLf & "最大カンマ数：[ 60 ]", "ﾃｷｽﾄﾌｧｲﾙ 取込み時 ｴﾗｰ", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 waitDlg.Hide()
+                StreamReader.Close()
                 Exit Sub
             End If
             'レコードをリストボックスに追加（26行まで）
@@ -447,11 +446,13 @@ Public Class frm_zTorikomiw
                 Me.Activate()
                 waitDlg.Hide()
                 Me.Cursor = Cursors.Default
+                StreamReader.Close()
                 Exit Sub
             Else
                 System.Windows.Forms.Application.DoEvents()
             End If
         Loop
+        StreamReader.Close()
 
         ' After the loop, kosuu holds the last row's column counter plus cCount. This loop
         ' therefore makes about 30000 minus that many more PerformStep calls to finish the dialog.
@@ -480,7 +481,7 @@ Public Class frm_zTorikomiw
             oCommand.CommandText = DB
             oConn.Open()
             oDataReader = oCommand.ExecuteReader()
-            ' Any failure here is swallowed. That includes an empty T＿基本情報, where Read returns
+            ' Any failure here is shown. That includes an empty T＿基本情報, where Read returns
             ' False and the column access throws. Both bounds then stay 0, so every positive
             ' registration number fails the range check. S_Zei stays Nothing, which turns off the
             ' price calculation in Insrt_Zousyo.
@@ -517,7 +518,7 @@ Public Class frm_zTorikomiw
             End If
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.ToString)
         Finally
             If oDataReader IsNot Nothing Then
                 oDataReader.Close()
@@ -1233,6 +1234,52 @@ Public Class frm_zTorikomiw
         Dim JUFU_KAUNT As Integer = 0           '図書重複カウンター
         Dim KANA_KAUNT As Integer = 0           'カナチェック用カウンター
 
+        '前回のチェックで決めた列位置をクリア（戻って項目名を変えた場合）
+        col_ISBN = -1
+        col_登録番号 = -1
+        col_受入日 = -1
+        col_書名 = -1
+        col_書名かな = -1
+        col_副書名 = -1
+        col_副書名かな = -1
+        col_叢書名等 = -1
+        col_叢書名等かな = -1
+        col_著者名 = -1
+        col_著者名かな = -1
+        col_媒体種別 = -1
+        col_分類記号 = -1
+        col_図書記号 = -1
+        col_巻冊記号 = -1
+        col_出版社 = -1
+        col_版年 = -1
+        col_頁数 = -1
+        col_判型 = -1
+        col_本体価格 = -1
+        col_TRCMARCNO = -1
+        col_内容紹介 = -1
+        col_件名 = -1
+        col_財源 = -1
+        col_受入先 = -1
+        col_価格 = -1
+        col_保管場所 = -1
+        col_別置記号 = -1
+        col_備考 = -1
+        col_付記事項 = -1
+        col_注記 = -1
+        col_除籍フラグ = -1
+        col_除籍年月日 = -1
+        col_除籍番号 = -1
+        col_除籍理由 = -1
+        col_不明図書フラグ = -1
+        col_不明日 = -1
+        col_不明理由 = -1
+        col_不明図書回数 = -1
+        col_帯出禁止フラグ = -1
+        col_バーコード印刷済フラグ = -1
+        col_背ラベル印刷済フラグ = -1
+        col_任意項目 = -1
+        col_学習件名 = -1
+        col_利用対象 = -1
         ' Captions are matched exactly to the combo texts, not to the database column names. The
         ' loop stops at Count-2 and so leaves out ISBN重複. The other work columns have captions
         ' equal to their own names, which never match a field.
@@ -1325,15 +1372,9 @@ Public Class frm_zTorikomiw
                 Case Is = "任意項目"
                     col_任意項目 = zz
                 Case Is = "学習件名"
-                    ' Same rule as in chk_ketugou_Click: 学習件名 and 利用対象 are mapped only when the
-                    ' table has more than 49 columns.
-                    If tblDaityou.Columns.Count > 49 Then
-                        col_学習件名 = zz
-                    End If
+                    col_学習件名 = zz
                 Case Is = "利用対象"
-                    If tblDaityou.Columns.Count > 49 Then
-                        col_利用対象 = zz
-                    End If
+                    col_利用対象 = zz
             End Select
         Next
 
@@ -1443,6 +1484,7 @@ Public Class frm_zTorikomiw
                                 If zFLG_Jyuufuku = "2" Then
                                     oConn.Close()
                                     Me.Close()
+                                    Exit Sub
 
                                 End If
                                 '更新処理用に上書き
@@ -1458,6 +1500,8 @@ Public Class frm_zTorikomiw
                                 End If
                             End If
                         End If
+                    Else
+                        ZTC_ERR_MESSEGE = ZTC_ERR_MESSEGE & "・「登録番号」が入力されていません。" & vbCrLf
                     End If
                 Else
                     ' Reached only when no column is mapped as 登録番号, which btn_Next_Click already
@@ -3123,7 +3167,7 @@ Public Class frm_zTorikomiw
                                 ' With 受入価格 empty, 価格 is derived from 本体価格 and the rate in S_Zei,
                                 ' cut down to a whole number. 1000 at 8 gives 1080, and 1234 at 10
                                 ' gives 1357. Without a rate, or without a 本体価格, NULL is stored.
-                                If tblDaityou.Rows(ii).Item(col_本体価格) <> "" Then
+                                If col_本体価格 >= 0 AndAlso tblDaityou.Rows(ii).Item(col_本体価格) <> "" Then
                                     Dim ZTmp As Integer = Int(tblDaityou.Rows(ii).Item(col_本体価格) * (1 + (CInt(S_Zei) / 100)))
                                     zTITLZS_insertTitle = zTITLZS_insertTitle & "価格,"
                                     zTITLZS_insertValue = zTITLZS_insertValue & ZTmp & ","
@@ -3362,10 +3406,9 @@ Public Class frm_zTorikomiw
                             zTITLZSSB_insertValue = zTITLZSSB_insertValue & "任意項目='',"
                         End If
                     End If
-                    ' 学習件名 and 利用対象 are written only when mapped to exactly column 43 and column
-                    ' 44. In any other position '' is stored, and an update then overwrites the
-                    ' existing value with ''.
-                    If col_学習件名 = 43 Then
+                    ' 学習件名 and 利用対象 are written from the column they are mapped to. Unmapped, ''
+                    ' is stored, and an update then overwrites the existing value with ''.
+                    If col_学習件名 >= 0 Then
                         zTBLZS_insertTitle = zTBLZS_insertTitle & "学習件名,"
                         p = AddParam(aCom, tblDaityou.Rows(ii).Item(col_学習件名))
                         zTBLZS_insertValue = zTBLZS_insertValue & p & ","
@@ -3375,7 +3418,7 @@ Public Class frm_zTorikomiw
                         zTBLZS_insertValue = zTBLZS_insertValue & "'',"
                         zTBLZSSB_insertValue = zTBLZSSB_insertValue & "学習件名='',"
                     End If
-                    If col_利用対象 = 44 Then
+                    If col_利用対象 >= 0 Then
                         zTBLZS_insertTitle = zTBLZS_insertTitle & "利用対象,"
                         p = AddParam(aCom, tblDaityou.Rows(ii).Item(col_利用対象))
                         zTBLZS_insertValue = zTBLZS_insertValue & p & ","

@@ -10,7 +10,7 @@ Namespace CommonHelpers
                 ByVal fuWinIni As UInteger) As Boolean
         End Function
 
-        Dim SPI_SETBEEP As UInteger = Convert.ToUInt32(&H2)
+        Dim SPI_SETBEEP As UInteger = &H2
 
         ''' <summary>
         ''' Acts only on Enter, Shift+Return, Up and Down. Keys.Enter and Keys.Return are the same
@@ -62,7 +62,7 @@ Namespace CommonHelpers
                 End If
             End If
 
-            SystemParametersInfo(SPI_SETBEEP, Convert.ToUInt32(0), Nothing, Convert.ToUInt32(0))
+            SystemParametersInfo(SPI_SETBEEP, 0, Nothing, 0)
         End Sub
 
         ''' <summary>
@@ -175,7 +175,6 @@ Namespace CommonHelpers
             Dim Root As System.Xml.XmlElement
             Dim el As System.Xml.XmlElement
             Dim No As Long
-            Dim LoopNo As Long
 
             objXMLDoc = New System.Xml.XmlDocument()
             objXMLDoc.XmlResolver = Nothing
@@ -193,8 +192,7 @@ Namespace CommonHelpers
                 'ルートノードの持っている兄弟要素を調べてその数だけ繰り返し
                 For No = 0 To Root.ChildNodes.Count - 1
 
-                    LoopNo = No
-                    Select Case LoopNo
+                    Select Case No
                         Case 0
                             ServerName = el.ChildNodes(0).Value
                         Case 1

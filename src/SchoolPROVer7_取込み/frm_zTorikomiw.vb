@@ -143,9 +143,7 @@ Public Class frm_zTorikomiw
             MessageBox.Show("スクールプロデータベースに接続出来ません", "ｴﾗｰ", MessageBoxButtons.OK, MessageBoxIcon.Error)
             wjudge = False
         Finally
-            ' State 0 is ConnectionState.Closed, so Close runs only when Open got beyond that
-            ' state.
-            If CInt(wCon.State) <> 0 Then wCon.Close()
+            If wCon.State <> ConnectionState.Closed Then wCon.Close()
 
             If wjudge = True Then
                 ' zCreate shows the file dialog and loads the file. Cancel in the dialog closes
@@ -426,7 +424,7 @@ Public Class frm_zTorikomiw
             ' columns and drops the rest. 登録番号重複 and ISBN重複 stay DBNull until Torikomi_Check sets
             ' them.
             For i As Integer = 0 To tblDaityou.Columns.Count - 3
-                NunRow(i) = CStr(zstr(kosuu)).ToString
+                NunRow(i) = CStr(zstr(kosuu))
                 kosuu = kosuu + 1
             Next
             tblDaityou.Rows.Add(NunRow)   '行設定を末尾に追加
@@ -828,7 +826,6 @@ Public Class frm_zTorikomiw
                 ' single quotes, as the other rows do.
                 Midasi = Microsoft.VisualBasic.Left(Midasi, Len(Midasi) - 1)
 
-                Dim s As Object = Split(Midasi, ",")
                 ' ItemArray fills columns from 0 in order, and columns past the last value keep
                 ' DBNull.
                 newRow1.ItemArray = Split(Midasi, ",")
@@ -2529,7 +2526,6 @@ Public Class frm_zTorikomiw
     Private Function ZousyoISBNID(ByVal IN_ISBN As String) As String
 
         Dim wk_ISBN As String = IN_ISBN
-        IN_ISBN = IN_ISBN
         wk_ISBN = wk_ISBN.Replace("-", "")
         ' A 10-digit ISBN loses its own check digit, gets "978" in front and a new check digit
         ' from checkDe. For example, "4-12-345678-9" becomes "412345678", then "978412345678" plus
@@ -2540,21 +2536,17 @@ Public Class frm_zTorikomiw
             IN_ISBN = IN_ISBN.Replace("-", "")
             wk_ISBN = Microsoft.VisualBasic.Left(wk_ISBN, Len(wk_ISBN) - 1)
             wk_ISBN = "978" & IN_ISBN & checkDe("978" & wk_ISBN)
-            Dim ww As String = wk_ISBN
             ' The pattern places hyphens at the fixed group lengths 3-1-6-2-1, whatever the real
             ' groups are. A non-digit makes CDbl throw, and the exception reaches the caller.
-            wk_ISBN = Format(CDbl(ww), "###-#-######-##-#")
+            wk_ISBN = Format(CDbl(wk_ISBN), "###-#-######-##-#")
         ElseIf Len(wk_ISBN) = 9 Then
             IN_ISBN = IN_ISBN.Replace("-", "")
             wk_ISBN = "978" & IN_ISBN & checkDe("978" & wk_ISBN)
-            Dim ww As String = wk_ISBN
-            wk_ISBN = Format(CDbl(ww), "###-#-######-##-#")
+            wk_ISBN = Format(CDbl(wk_ISBN), "###-#-######-##-#")
         ElseIf Len(wk_ISBN) = 12 Then
-            Dim ww As String = wk_ISBN
-            wk_ISBN = Format(CDbl(ww), "###-#-######-##-#")
+            wk_ISBN = Format(CDbl(wk_ISBN), "###-#-######-##-#")
         ElseIf Len(wk_ISBN) = 13 Then
-            Dim ww As String = wk_ISBN
-            wk_ISBN = Format(CDbl(ww), "###-#-######-##-#")
+            wk_ISBN = Format(CDbl(wk_ISBN), "###-#-######-##-#")
         End If
         IN_ISBN = wk_ISBN
 
@@ -2755,9 +2747,9 @@ Public Class frm_zTorikomiw
                     '書誌のための更新処理（一部の情報は書誌に追加）
                     If col_ISBN >= 0 Then       '列が１つも無かったら列インデックス0までのループを抜ける
                         If tblDaityou.Rows(ii).Item(col_ISBN) <> "" Then
-                            Dim DRY_t As String = CStr(tblDaityou.Rows(ii).Item(col_ISBN)).ToString
+                            Dim DRY_t As String = CStr(tblDaityou.Rows(ii).Item(col_ISBN))
 
-                            Dim DRY_ISBN As String = CStr(tblDaityou.Rows(ii).Item(col_ISBN)).ToString
+                            Dim DRY_ISBN As String = CStr(tblDaityou.Rows(ii).Item(col_ISBN))
 
                             DRY_t = DRY_t.Replace("-", "")      'ハイフンは半角カウントしない
 
@@ -2766,19 +2758,15 @@ Public Class frm_zTorikomiw
                                 DRY_ISBN = DRY_ISBN.Replace("-", "")
                                 DRY_t = Microsoft.VisualBasic.Left(DRY_t, Len(DRY_t) - 1)
                                 DRY_t = "978" & DRY_ISBN & checkDe("978" & DRY_t)
-                                Dim ww As String = DRY_t
-                                DRY_t = Format(CDbl(ww), "###-#-######-##-#")
+                                DRY_t = Format(CDbl(DRY_t), "###-#-######-##-#")
                             ElseIf Len(DRY_t) = 9 Then
                                 DRY_ISBN = DRY_ISBN.Replace("-", "")
                                 DRY_t = "978" & DRY_ISBN & checkDe("978" & DRY_t)
-                                Dim ww As String = DRY_t
-                                DRY_t = Format(CDbl(ww), "###-#-######-##-#")
+                                DRY_t = Format(CDbl(DRY_t), "###-#-######-##-#")
                             ElseIf Len(DRY_t) = 12 Then
-                                Dim ww As String = DRY_t
-                                DRY_t = Format(CDbl(ww), "###-#-######-##-#")
+                                DRY_t = Format(CDbl(DRY_t), "###-#-######-##-#")
                             ElseIf Len(DRY_t) = 13 Then
-                                Dim ww As String = DRY_t
-                                DRY_t = Format(CDbl(ww), "###-#-######-##-#")
+                                DRY_t = Format(CDbl(DRY_t), "###-#-######-##-#")
                             End If
 
                             ' The stored ISBN is the bare 13 digits; the hyphens from Format only
@@ -3631,7 +3619,7 @@ Public Class frm_zTorikomiw
 
         ' IN_ISBN must hold digits only; any other character makes CDbl throw.
         For cnt1 = 1 To Len(IN_ISBN)
-            If Fix(cnt1) Mod 2 = 0 Then
+            If cnt1 Mod 2 = 0 Then
                 '-- 偶数桁の総合計を計算
                 odd_keta = CInt(odd_keta + CDbl(IN_ISBN.Substring(cnt1 - 1, 1)))
             Else
@@ -3899,7 +3887,7 @@ Public Class frm_zTorikomiw
         If Not tfp.EndOfData Then
             buf = tfp.ReadFields()
 
-            Dim lastIndex As Integer = CInt(buf.Length)
+            Dim lastIndex As Integer = buf.Length
             If hasHeader Then
                 For i As Integer = 0 To lastIndex - 1
                     dt.Columns.Add(New System.Data.DataColumn(buf(i)))
